@@ -1,0 +1,28 @@
+Imports System.Globalization
+Imports System.Windows
+Imports System.Windows.Data
+
+<ValueConversion(GetType(Boolean), GetType(Visibility))> _
+Public Class BooleanToVisibilityConverter
+  Implements IValueConverter
+  Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
+    Try
+      ' Convert.ToBoolean turns Nothing into False, so a null binding collapses; values it cannot
+      ' convert throw and end in the Catch.
+      Dim val As Boolean? = System.Convert.ToBoolean(value)
+      If Not val.HasValue Then Return Nothing
+      If val.Value Then Return Visibility.Visible
+      If parameter IsNot Nothing Then
+        ' Only the exact, case-sensitive text "Hidden" keeps the layout space; any other parameter
+        ' collapses.
+        Return If(parameter.ToString() = "Hidden", Visibility.Hidden, Visibility.Collapsed)
+      End If
+      Return Visibility.Collapsed
+    Catch ex As Exception
+      Return Nothing
+    End Try
+  End Function
+  Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack
+    Throw New NotSupportedException()
+  End Function
+End Class

@@ -1,0 +1,167 @@
+using System;
+using System.Windows;
+using System.Windows.Controls;
+using Microsoft.VisualBasic;
+using Microsoft.VisualBasic.CompilerServices;
+using Zenrilin.WPF.Controls.ImageControls;
+
+namespace ImageControls_Sample_Project
+{
+	public partial class MainWindow : Window
+	{
+		private string AppPath;
+		private bool isPaused;
+
+		public MainWindow()
+		{
+			AppPath = AppDomain.CurrentDomain.BaseDirectory;
+			isPaused = false;
+			InitializeComponent();
+		}
+
+		private void Window_Loaded(object sender, RoutedEventArgs e)
+		{
+			slideShow.ImageInfoList = CreateListOfImagesWithSpecificeffectForEveryImage();
+		}
+
+		private void slideShow_ImageChanged(object sender, RoutedEventArgs e)
+		{
+			SlideShow slideShow = sender as SlideShow;
+			if (slideShow != null)
+			{
+				SlideShow _slideShow = slideShow;
+				// Shows a one-based position, e.g. index 2 of 5 images gives "3/5"; an empty list
+				// gives "0/0" rather than "1/0".
+				_slideShow.NavigationText = (_slideShow.ImageInfoList.Count > 0 ? checked(_slideShow.CurrentImageIndex + 1) : 0) + "/" + _slideShow.ImageInfoList.Count;
+			}
+		}
+
+		private void btnAutoPlay_Click(object sender, RoutedEventArgs e)
+		{
+			// The handler is attached to the parent panel, so OriginalSource tells which of the
+			// three buttons raised Click.
+			Button button = e.OriginalSource as Button;
+			if (button != null)
+			{
+				if ((object)button == btnStartSlideShow)
+				{
+					slideShow.StartSlideShow();
+					isPaused = false;
+				}
+				else if ((object)button == btnStopSlideShow)
+				{
+					slideShow.PauseSlideShow();
+					isPaused = true;
+				}
+				else if (!((object)button != btnResumeSlideShow) && isPaused)
+				{
+					slideShow.ResumeSlideShow();
+					isPaused = false;
+				}
+			}
+		}
+
+		private void GroupBoxUISettings_Checked(object sender, RoutedEventArgs e)
+		{
+			// Checked and Unchecked bubble up from any checkbox in the group box, so each branch
+			// maps one checkbox to one slide-show property.
+			CheckBox checkBox = e.OriginalSource as CheckBox;
+			if (checkBox != null)
+			{
+				if ((object)checkBox == chkInSpaceButtons)
+				{
+					slideShow.ShowButtonsInSpace = true;
+				}
+				else if ((object)checkBox == chkSmallButtons)
+				{
+					slideShow.ShowButtonsSmall = true;
+				}
+				else if ((object)checkBox == chkCaption)
+				{
+					slideShow.ShowCaption = true;
+				}
+				else if ((object)checkBox == chkNavigationText)
+				{
+					slideShow.ShowNavigationText = true;
+				}
+				else if ((object)checkBox == chkLooping)
+				{
+					slideShow.Looping = true;
+				}
+				else if ((object)checkBox == chkSameEffectForAllImages)
+				{
+					slideShow.UseSameSlidingEffectForAllImages = true;
+				}
+			}
+		}
+
+		private void GroupBoxUISettings_Unchecked(object sender, RoutedEventArgs e)
+		{
+			CheckBox checkBox = e.OriginalSource as CheckBox;
+			if (checkBox != null)
+			{
+				if ((object)checkBox == chkInSpaceButtons)
+				{
+					slideShow.ShowButtonsInSpace = false;
+				}
+				else if ((object)checkBox == chkSmallButtons)
+				{
+					slideShow.ShowButtonsSmall = false;
+				}
+				else if ((object)checkBox == chkCaption)
+				{
+					slideShow.ShowCaption = false;
+				}
+				else if ((object)checkBox == chkNavigationText)
+				{
+					slideShow.ShowNavigationText = false;
+				}
+				else if ((object)checkBox == chkLooping)
+				{
+					slideShow.Looping = false;
+				}
+				else if ((object)checkBox == chkSameEffectForAllImages)
+				{
+					slideShow.UseSameSlidingEffectForAllImages = false;
+				}
+			}
+		}
+
+		private void txtImageDuration_TextChanged(object sender, TextChangedEventArgs e)
+		{
+			TextBox textBox = sender as TextBox;
+			if (textBox != null)
+				try
+				{
+					// Text that cannot be converted, such as an empty box or a partly typed value,
+					// throws and is swallowed, so the previous duration stays.
+					float single = Conversions.ToSingle(textBox.Text);
+					// Zero and negative values are ignored; for example "2.5" sets a duration of
+					// 2.5 seconds.
+					if (single > 0f) slideShow.SlideDuration = TimeSpan.FromSeconds(single);
+				}
+				catch (Exception ex)
+				{
+					ProjectData.SetProjectError(ex);
+					ProjectData.ClearProjectError();
+				}
+		}
+
+		private void txtEffectDuration_TextChanged(object sender, TextChangedEventArgs e)
+		{
+			TextBox textBox = sender as TextBox;
+			if (textBox != null)
+				try
+				{
+					float single = Conversions.ToSingle(textBox.Text);
+					// Same rule as the image duration: only positive seconds reach the control.
+					if (single > 0f) slideShow.SlidingEffectDuration = TimeSpan.FromSeconds(single);
+				}
+				catch (Exception ex)
+				{
+					ProjectData.SetProjectError(ex);
+					ProjectData.ClearProjectError();
+				}
+		}
+	}
+}
