@@ -630,6 +630,8 @@ Public Class SlideShow : Inherits Control
     ''' </summary>
     Shared Sub New()
 
+        DefaultStyleKeyProperty.OverrideMetadata(GetType(SlideShow), New FrameworkPropertyMetadata(GetType(SlideShow)))
+
         _cmdMovePrevious = New RoutedCommand("MovePrevious", GetType(SlideShow))
 
         CommandManager.RegisterClassCommandBinding(GetType(SlideShow), _
