@@ -1,4 +1,6 @@
 using System;
+using System.Collections.Generic;
+using System.IO;
 using System.Windows;
 using System.Windows.Controls;
 using Microsoft.VisualBasic;
@@ -22,6 +24,20 @@ namespace ImageControls_Sample_Project
 		private void Window_Loaded(object sender, RoutedEventArgs e)
 		{
 			slideShow.ImageInfoList = CreateListOfImagesWithSpecificeffectForEveryImage();
+		}
+
+		private List<ImageInfo> CreateListOfImagesWithSpecificeffectForEveryImage()
+		{
+			// SlideShow needs absolute paths, so each picture is found in the Images folder beside
+			// the program.
+			string imagesPath = Path.Combine(AppPath, "Images");
+			List<ImageInfo> list = new List<ImageInfo>();
+			list.Add(new ImageInfo(Path.Combine(imagesPath, "Red.png"), "Red", SlideShow.SlidingEffectEnum.FadeIn));
+			list.Add(new ImageInfo(Path.Combine(imagesPath, "Orange.png"), "Orange", SlideShow.SlidingEffectEnum.MoveInFromLeft));
+			list.Add(new ImageInfo(Path.Combine(imagesPath, "Green.png"), "Green", SlideShow.SlidingEffectEnum.MoveInFromTop));
+			list.Add(new ImageInfo(Path.Combine(imagesPath, "Blue.png"), "Blue", SlideShow.SlidingEffectEnum.ZoomInFromMiddle));
+			list.Add(new ImageInfo(Path.Combine(imagesPath, "Purple.png"), "Purple", SlideShow.SlidingEffectEnum.ZoomInFromBottomRight));
+			return list;
 		}
 
 		private void slideShow_ImageChanged(object sender, RoutedEventArgs e)
