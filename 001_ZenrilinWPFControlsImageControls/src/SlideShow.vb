@@ -32,6 +32,8 @@ Public Class SlideShow : Inherits Control
         ' The timer starts disabled with a 5-second interval. That interval stays until
         ' SlideDuration is set, because its change callback is the only place that updates it.
         Me.timer = New DispatcherTimer() With {.IsEnabled = False, .Interval = TimeSpan.FromSeconds(5.0)}
+        ' Each control gets its own empty list, so images added to one never show in another.
+        Me.SetCurrentValue(ImageInfoListProperty, New List(Of ImageInfo))
 
     End Sub
 
@@ -672,6 +674,7 @@ Public Class SlideShow : Inherits Control
                         Else
                             .SetImage(Nothing)
                         End If
+                        .CheckButtonsForEnabled()
                         .RaiseEvent(New RoutedEventArgs(ImageChangedEvent))
                     End If
                 Catch
@@ -950,15 +953,10 @@ Public Class SlideShow : Inherits Control
                     Me.ChangeImage(1)
 
                     ' This runs only on the tick that moves the show onto the second picture
-                    ' (index 1). It pushes a synthetic Key.Up KeyDown for the primary keyboard
-                    ' through the input manager. Any exception is ignored.
+                    ' (index 1). A tick is no input, so the commands' CanExecute is asked again
+                    ' here, and the Previous buttons turn on without looping.
                     If Me.CurrentImageIndex = 1 Then
-                        Try
-                            Dim args As New KeyEventArgs(Keyboard.PrimaryDevice, Keyboard.PrimaryDevice.ActiveSource, 0, Key.Up)
-                            args.RoutedEvent = Keyboard.KeyDownEvent
-                            InputManager.Current.ProcessInput(args)
-                        Catch
-                        End Try
+                        CommandManager.InvalidateRequerySuggested()
                     End If
                 Else
                     Me.StopSlideShow()
@@ -1110,10 +1108,11 @@ Public Class SlideShow : Inherits Control
     Public Sub GotoSlide(slideCaption As String)
 
         ' A caption made only of blank space is ignored. slideCaption must not be Nothing, because
-        ' Trim is called on it. The match ignores case because both sides are upper-cased.
+        ' Trim is called on it. The match ignores case because both sides are upper-cased. The
+        ' first picture with that caption is shown, and pictures without a caption never match.
         If Me.ImageInfoList IsNot Nothing AndAlso slideCaption.Trim().Length <> 0 Then
             Dim imgInfoBySearch As ImageInfo = Me.ImageInfoList.Where( _
-                    Function(p) p.Caption.ToUpper() = slideCaption.ToUpper()).SingleOrDefault()
+                    Function(p) p.Caption IsNot Nothing AndAlso p.Caption.ToUpper() = slideCaption.ToUpper()).FirstOrDefault()
             If imgInfoBySearch IsNot Nothing Then
                 Dim indexImgBySearch As Integer = Me.ImageInfoList.IndexOf(imgInfoBySearch)
                 ' IndexOf gives a 0-based index, and GotoSlide expects 1-based, hence the +1.
