@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Windows;
 using System.Windows.Controls;
-using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using Zenrilin.WPF.Controls.ImageControls;
 
@@ -45,10 +44,9 @@ namespace ImageControls_Sample_Project
 			SlideShow slideShow = sender as SlideShow;
 			if (slideShow != null)
 			{
-				SlideShow _slideShow = slideShow;
 				// Shows a one-based position, e.g. index 2 of 5 images gives "3/5"; an empty list
 				// gives "0/0" rather than "1/0".
-				_slideShow.NavigationText = (_slideShow.ImageInfoList.Count > 0 ? checked(_slideShow.CurrentImageIndex + 1) : 0) + "/" + _slideShow.ImageInfoList.Count;
+				slideShow.NavigationText = (slideShow.ImageInfoList.Count > 0 ? slideShow.CurrentImageIndex + 1 : 0) + "/" + slideShow.ImageInfoList.Count;
 			}
 		}
 
@@ -59,17 +57,17 @@ namespace ImageControls_Sample_Project
 			Button button = e.OriginalSource as Button;
 			if (button != null)
 			{
-				if ((object)button == btnStartSlideShow)
+				if (button == btnStartSlideShow)
 				{
 					slideShow.StartSlideShow();
 					isPaused = false;
 				}
-				else if ((object)button == btnStopSlideShow)
+				else if (button == btnStopSlideShow)
 				{
 					slideShow.PauseSlideShow();
 					isPaused = true;
 				}
-				else if (!((object)button != btnResumeSlideShow) && isPaused)
+				else if (button == btnResumeSlideShow && isPaused)
 				{
 					slideShow.ResumeSlideShow();
 					isPaused = false;
@@ -84,27 +82,27 @@ namespace ImageControls_Sample_Project
 			CheckBox checkBox = e.OriginalSource as CheckBox;
 			if (checkBox != null)
 			{
-				if ((object)checkBox == chkInSpaceButtons)
+				if (checkBox == chkInSpaceButtons)
 				{
 					slideShow.ShowButtonsInSpace = true;
 				}
-				else if ((object)checkBox == chkSmallButtons)
+				else if (checkBox == chkSmallButtons)
 				{
 					slideShow.ShowButtonsSmall = true;
 				}
-				else if ((object)checkBox == chkCaption)
+				else if (checkBox == chkCaption)
 				{
 					slideShow.ShowCaption = true;
 				}
-				else if ((object)checkBox == chkNavigationText)
+				else if (checkBox == chkNavigationText)
 				{
 					slideShow.ShowNavigationText = true;
 				}
-				else if ((object)checkBox == chkLooping)
+				else if (checkBox == chkLooping)
 				{
 					slideShow.Looping = true;
 				}
-				else if ((object)checkBox == chkSameEffectForAllImages)
+				else if (checkBox == chkSameEffectForAllImages)
 				{
 					slideShow.UseSameSlidingEffectForAllImages = true;
 				}
@@ -116,27 +114,27 @@ namespace ImageControls_Sample_Project
 			CheckBox checkBox = e.OriginalSource as CheckBox;
 			if (checkBox != null)
 			{
-				if ((object)checkBox == chkInSpaceButtons)
+				if (checkBox == chkInSpaceButtons)
 				{
 					slideShow.ShowButtonsInSpace = false;
 				}
-				else if ((object)checkBox == chkSmallButtons)
+				else if (checkBox == chkSmallButtons)
 				{
 					slideShow.ShowButtonsSmall = false;
 				}
-				else if ((object)checkBox == chkCaption)
+				else if (checkBox == chkCaption)
 				{
 					slideShow.ShowCaption = false;
 				}
-				else if ((object)checkBox == chkNavigationText)
+				else if (checkBox == chkNavigationText)
 				{
 					slideShow.ShowNavigationText = false;
 				}
-				else if ((object)checkBox == chkLooping)
+				else if (checkBox == chkLooping)
 				{
 					slideShow.Looping = false;
 				}
-				else if ((object)checkBox == chkSameEffectForAllImages)
+				else if (checkBox == chkSameEffectForAllImages)
 				{
 					slideShow.UseSameSlidingEffectForAllImages = false;
 				}
@@ -151,15 +149,13 @@ namespace ImageControls_Sample_Project
 				{
 					// Text that cannot be converted, such as an empty box or a partly typed value,
 					// throws and is swallowed, so the previous duration stays.
-					float single = Conversions.ToSingle(textBox.Text);
+					float seconds = Conversions.ToSingle(textBox.Text);
 					// Zero and negative values are ignored; for example "2.5" sets a duration of
 					// 2.5 seconds.
-					if (single > 0f) slideShow.SlideDuration = TimeSpan.FromSeconds(single);
+					if (seconds > 0f) slideShow.SlideDuration = TimeSpan.FromSeconds(seconds);
 				}
-				catch (Exception ex)
+				catch (Exception)
 				{
-					ProjectData.SetProjectError(ex);
-					ProjectData.ClearProjectError();
 				}
 		}
 
@@ -169,14 +165,12 @@ namespace ImageControls_Sample_Project
 			if (textBox != null)
 				try
 				{
-					float single = Conversions.ToSingle(textBox.Text);
+					float seconds = Conversions.ToSingle(textBox.Text);
 					// Same rule as the image duration: only positive seconds reach the control.
-					if (single > 0f) slideShow.SlidingEffectDuration = TimeSpan.FromSeconds(single);
+					if (seconds > 0f) slideShow.SlidingEffectDuration = TimeSpan.FromSeconds(seconds);
 				}
-				catch (Exception ex)
+				catch (Exception)
 				{
-					ProjectData.SetProjectError(ex);
-					ProjectData.ClearProjectError();
 				}
 		}
 	}
