@@ -5,13 +5,11 @@ Imports System.Windows.Data
 <ValueConversion(GetType(Boolean), GetType(Visibility))> _
 Public Class BooleanToVisibilityConverter
   Implements IValueConverter
-  Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
+  Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
     Try
       ' Convert.ToBoolean turns Nothing into False, so a null binding collapses; values it cannot
       ' convert throw and end in the Catch.
-      Dim val As Boolean? = System.Convert.ToBoolean(value)
-      If Not val.HasValue Then Return Nothing
-      If val.Value Then Return Visibility.Visible
+      If System.Convert.ToBoolean(value) Then Return Visibility.Visible
       If parameter IsNot Nothing Then
         ' Only the exact, case-sensitive text "Hidden" keeps the layout space; any other parameter
         ' collapses.
@@ -22,7 +20,7 @@ Public Class BooleanToVisibilityConverter
       Return Nothing
     End Try
   End Function
-  Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack
+  Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
     Throw New NotSupportedException()
   End Function
 End Class
